@@ -214,29 +214,28 @@ int WritePrivateProfileString(const char *app, const char *key, const char *valu
     return ok;
 }
 
-/* Copies at most size-1 characters of the value, or of the default, and returns how many. */
+/* Copies the value, or the default, into the buffer and returns how many bytes it copied. As in the
+ * ANSI function, size counts bytes: at most size-1 are copied, cut between UTF-8 characters. */
 int GetPrivateProfileString(const char *app, const char *key, const char *def, char *buffer, int size, const char *path)
 {
     char *value = read_value(app, key, path);
     const char *src = value != NULL ? value : (def != NULL ? def : "");
-    int chars = 0;
-    size_t bytes = 0;
+    size_t bytes = strlen(src);
 
     if (buffer == NULL || size <= 0) {
         free(value);
         return 0;
     }
-    while (src[bytes] != '\0' && chars < size - 1) {
-        /* one UTF-8 character: its lead byte and the continuation bytes after it */
-        bytes++;
-        while ((src[bytes] & 0xC0) == 0x80)
-            bytes++;
-        chars++;
+    if (bytes > (size_t)size - 1) {
+        bytes = size - 1;
+        /* back to the start of the character that would be cut */
+        while (bytes > 0 && (src[bytes] & 0xC0) == 0x80)
+            bytes--;
     }
     memcpy(buffer, src, bytes);
     buffer[bytes] = '\0';
     free(value);
-    return chars;
+    return (int)bytes;
 }
 
 /* The value read as a signed decimal integer (0 when it starts with no number), or the default. */

@@ -1152,7 +1152,7 @@ DoColor:
         fs.Close()
     End Sub
 
-    Public Sub Read_Xml_Serialize(ByVal sPath As String, ByVal oClass As Object)
+    Public Sub Read_Xml_Serialize(ByVal sPath As String, ByRef oClass As Object)
         Dim Serializer As New Xml.Serialization.XmlSerializer(oClass.GetType)
         ' FileMode.Open throws when the file does not exist.
         Dim fs As New FileStream(sPath, FileMode.Open)

@@ -1255,7 +1255,7 @@ Module mdlSystem
 
     ''<summary>Xmlから読み込み</summary>
     Public Sub Read_Xml_Serialize(ByVal sPath As String, _
-                                  ByVal oClass As Object)
+                                  ByRef oClass As Object)
 
         Dim serializer As New Xml.Serialization.XmlSerializer(oClass.GetType())
         ' FileMode.Open throws when the file does not exist.
