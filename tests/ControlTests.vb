@@ -78,6 +78,23 @@ Public Class ControlTests
         lv2.Columns.Add("c", 10)
         Get_ini_ListView_Width(lv2, "", sPath)
         Assert.Equal(New Integer() {80, 120, 100}, lv2.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Width).ToArray())
+
+        Dim sc As New SplitContainer With {.Name = "scMain", .Size = New Size(300, 200)}
+        sc.SplitterDistance = 70
+        Set_ini_SplitContainer(sc, sPath)
+        Dim sc2 As New SplitContainer With {.Name = "scMain", .Size = New Size(300, 200)}
+        Get_ini_SplitContainer(sc2, 40, sPath)
+        Assert.Equal(70, sc2.SplitterDistance)
+
+        'チェックボックスは親の名前のセクションに保存する
+        Dim pnl As New Panel With {.Name = "pnlOption"}
+        Dim chk As New CheckBox With {.Name = "chkAuto", .Checked = True}
+        pnl.Controls.Add(chk)
+        Set_ini_CheckBox(chk, sPath)
+        Assert.True(ExcelReadOnly.mdlSystem.Get_ini_Boolean("pnlOption", "chkAuto", False, sPath))
+        chk.Checked = False
+        Get_ini_CheckBox(chk, False, sPath)
+        Assert.True(chk.Checked)
     End Sub
 
     <Fact>

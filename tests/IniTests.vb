@@ -117,7 +117,13 @@ Public Class IniTests
             frm.StartPosition = FormStartPosition.Manual
             frm.Show()
             Assert.Equal(New Rectangle(40, 50, 400, 300), frm.Bounds)
+            '最小化のまま閉じたときは保存しない
+            frm.Width = 500
+            frm.WindowState = FormWindowState.Minimized
+            WaitFor(Function() frm.WindowState = FormWindowState.Minimized)
+            frm.Close()
         End Using
+        Assert.Equal(400, Get_ini_Integer("FormEx", "Width", 0, sIni))
 
         '固定の枠はサイズを戻さない
         Using frm As New Syreza.FormEx
