@@ -142,10 +142,13 @@ Public Class FormTests
         Using frm As New SampleOption(setting)
             frm.Show()
             frm.txtName.Text = "Enter"
+            '数値でない文字は書き戻さず、ほかの値は保存する
+            frm.txtCount.Text = ""
             Press(frm, Keys.Enter)
             Assert.False(frm.Visible)
         End Using
         Assert.Equal("Enter", setting.txtName)
+        Assert.Equal(12, setting.txtCount)
     End Sub
 
     <Fact>
@@ -269,12 +272,12 @@ Public Class FormTests
         Dim sRecord As String = NewOpenRecord()
         Using frm As New Syreza.FormMail
             frm.txtTo.Text = "to@example.com"
-            frm.txtSubject.Text = "件名"
-            frm.txtBody.Text = "一行目" & vbCrLf & "二行目"
+            frm.txtSubject.Text = "Q&A #2"
+            frm.txtBody.Text = "a?b" & vbCrLf & "100%"
             frm.Show()
             Assert.True(frm.txtTo.ReadOnly AndAlso frm.txtSubject.ReadOnly AndAlso frm.txtBody.ReadOnly)
             frm.btnMail.PerformClick()
-            Assert.Equal(New String() {"mailto:to@example.com?subject=件名&body=一行目%0D%0A二行目"}, ReadOpenRecord(sRecord, 1))
+            Assert.Equal(New String() {"mailto:to@example.com?subject=Q%26A%20%232&body=a%3Fb%0D%0A100%25"}, ReadOpenRecord(sRecord, 1))
 
             frm.txtBody.Select(0, 0)
             Press(frm.txtBody, Keys.Control Or Keys.A)

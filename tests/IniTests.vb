@@ -59,6 +59,15 @@ Public Class IniTests
         Assert.Empty(Get_ini_ListInteger("L", sPath))
         Set_ini_ListString("LS", New List(Of String) From {"一", "二"}, sPath)
         Assert.Equal(New List(Of String) From {"一", "二"}, Get_ini_ListString("LS", sPath))
+
+        '二次元配列の未設定の要素は空文字で保存する
+        Dim a(1, 1) As String
+        a(0, 0) = "左上"
+        a(1, 1) = "右下"
+        Syreza.mdlSystem.Set_ini_Array2("A", a, sPath)
+        Assert.Equal(New String() {"左上", "", "", "右下"}, Syreza.mdlSystem.Get_ini_Array2("A", sPath).Cast(Of String)())
+        Set_ini_Array2("A", a, sPath)
+        Assert.Equal(New String() {"左上", "", "", "右下"}, Get_ini_Array2("A", sPath).Cast(Of String)())
     End Sub
 
     <Fact>

@@ -153,8 +153,8 @@ Module mdlSystem
 
     ''' <summary>
     ''' Unlike the list writers, this neither clears the section nor stores a last index. X and Y
-    ''' are the real lengths of a two-dimensional array, and every element must be non-Nothing
-    ''' because ToString is called on it.
+    ''' are the real lengths of a two-dimensional array. Nothing and DBNull elements are written as
+    ''' empty text.
     ''' </summary>
     Sub Set_ini_Array2(ByVal sApp As String, ByVal aList As System.Array, ByVal sPath As String)
         Dim y As Integer
@@ -171,7 +171,7 @@ Module mdlSystem
             For x = 0 To X_Cnt - 1
                 For y = 0 To Y_Cnt - 1
                     ' The key is "x,y", for example "2,0" for row 2, column 0.
-                    Set_ini_String(sApp, x & "," & y, aList.GetValue(x, y).ToString, sPath)
+                    Set_ini_String(sApp, x & "," & y, IsNothingEx(aList.GetValue(x, y)), sPath)
                 Next
             Next
         End If
@@ -636,8 +636,7 @@ DoColor:
             Dim Temp As String = ""
             Temp = s2
             ' The backslash must be escaped first; otherwise the backslashes added by the later
-            ' replacements would be doubled. Characters such as | ^ $ are not escaped and keep
-            ' their regex meaning.
+            ' replacements would be doubled. Only | is not escaped and keeps its regex meaning.
             Temp = Replace(Temp, "\", "\\")
             Temp = Replace(Temp, "?", "\?")
             Temp = Replace(Temp, "*", "\*")
@@ -649,6 +648,8 @@ DoColor:
             Temp = Replace(Temp, "]", "\]")
             Temp = Replace(Temp, "(", "\(")
             Temp = Replace(Temp, ")", "\)")
+            Temp = Replace(Temp, "^", "\^")
+            Temp = Replace(Temp, "$", "\$")
 
             s2 = Temp
         Else
@@ -673,6 +674,7 @@ DoColor:
                 wNarrow = Replace(wNarrow, "]", "\]")
                 wNarrow = Replace(wNarrow, "(", "\(")
                 wNarrow = Replace(wNarrow, ")", "\)")
+                wNarrow = Replace(wNarrow, "^", "\^")
 
                 If sw.ToString = "|" Then
                     '全角文字と半角文字に含まれない記号
@@ -966,11 +968,11 @@ DoColor:
         ' Runs the .exe file
 
         returnValue = ShellExecute(hWnd, "Open", FilePath, Parameters, WorkDir, WindowSize)
-        ' ShellExecute returns a value greater than 32 on success. Codes below 31 are reported to
+        ' ShellExecute returns a value greater than 32 on success. Codes up to 32 are reported to
         ' the user in a modal error box.
         Msg = ""
         ' Determine if an error occured and display a message to the user
-        If returnValue < 31 Then
+        If returnValue <= 32 Then
             Select Case returnValue
                 Case 0
                     '0:The operating system is out of memory or resources.
@@ -1148,8 +1150,11 @@ DoColor:
         ' parameterless constructor.
         Dim fs As New FileStream(sPath, FileMode.Create)
 
-        serializer.Serialize(fs, oClass)
-        fs.Close()
+        Try
+            serializer.Serialize(fs, oClass)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
     Public Sub Read_Xml_Serialize(ByVal sPath As String, ByRef oClass As Object)
@@ -1157,7 +1162,10 @@ DoColor:
         ' FileMode.Open throws when the file does not exist.
         Dim fs As New FileStream(sPath, FileMode.Open)
 
-        oClass = Serializer.Deserialize(fs)
-        fs.Close()
+        Try
+            oClass = Serializer.Deserialize(fs)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 End Module

@@ -42,17 +42,17 @@ Public Class FormMail
 
     'メール起動ボタン
     Private Sub btnMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMail.Click
-        ' Any exception from building the link or starting the client is swallowed, and nothing is
-        ' shown.
+        ' The subject and body are percent-encoded, so line breaks become %0D%0A. An exception from
+        ' building the link or starting the client is shown to the user.
         Try
             Dim mailStr As String = ""
 
             mailStr = ("mailto:" + txtTo.Text _
-                    + "?subject=" + txtSubject.Text _
-                    + "&body=" + Replace(txtBody.Text, vbCrLf, "%0D%0A"))
+                    + "?subject=" + Uri.EscapeDataString(txtSubject.Text) _
+                    + "&body=" + Uri.EscapeDataString(txtBody.Text))
             System.Diagnostics.Process.Start(mailStr)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

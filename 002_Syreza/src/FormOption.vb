@@ -111,13 +111,15 @@ Public Class FormOption
                     Select Case ControlType
                         Case "txt" '文字・数値
                             ' Under a "txt" control, only Int32, Int64 and String properties are
-                            ' written back; other types are left unchanged.
+                            ' written back; other types, and numbers whose text is not numeric, are
+                            ' left unchanged.
                             Dim vType As String = p.PropertyType.Name
                             Select Case vType
                                 Case "Int32", "Int64"
-                                    ' CInt throws on empty or non-numeric text and rounds
-                                    ' fractional text, so "2.5" becomes 2.
-                                    p.SetValue(oClass, CInt(OBJCONTROL(0).Text), Nothing)
+                                    ' Fractional text is rounded, so "2.5" becomes 2.
+                                    If IsNumeric(OBJCONTROL(0).Text) Then
+                                        p.SetValue(oClass, Convert.ChangeType(CLng(OBJCONTROL(0).Text), p.PropertyType), Nothing)
+                                    End If
                                 Case "String"
                                     p.SetValue(oClass, OBJCONTROL(0).Text, Nothing)
                             End Select

@@ -295,6 +295,7 @@ Public Class FormVersion
         Try
             Call System.Diagnostics.Process.Start(btnURL.Text)
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub
@@ -308,6 +309,7 @@ Public Class FormVersion
             Mailto = "mailto:" & btnMail.Text
             Call System.Diagnostics.Process.Start(Mailto)
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "実行エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

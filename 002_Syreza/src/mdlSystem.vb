@@ -167,7 +167,7 @@ Module mdlSystem
         If Limt1 > -1 And Limt2 > -1 Then
             For iFor1 = 0 To Limt1 - 1
                 For iFor2 = 0 To Limt2 - 1
-                    Set_ini_String(sApp, iFor1 & "," & iFor2, aList.GetValue(iFor1, iFor2).ToString, sPath)
+                    Set_ini_String(sApp, iFor1 & "," & iFor2, IsNothingEx(aList.GetValue(iFor1, iFor2)), sPath)
                 Next
             Next
         End If
@@ -697,6 +697,8 @@ Module mdlSystem
             stemp = Replace(stemp, "]", "\]")
             stemp = Replace(stemp, "(", "\(")
             stemp = Replace(stemp, ")", "\)")
+            stemp = Replace(stemp, "^", "\^")
+            stemp = Replace(stemp, "$", "\$")
 
             Pattern = stemp
 
@@ -723,6 +725,7 @@ Module mdlSystem
                 sList = Replace(sList, "]", "\]")
                 sList = Replace(sList, "(", "\(")
                 sList = Replace(sList, ")", "\)")
+                sList = Replace(sList, "^", "\^")
                 ' "|" is kept bare so that it still works as an OR between search words.
                 If oneC.ToString() = "|" Then
                     oMemory.Append(sList)
@@ -1040,9 +1043,9 @@ Module mdlSystem
 
 
         sError = ""
-        ' Return values below 31 are shown to the user as an error; 0 means the system ran out of
+        ' Return values up to 32 are shown to the user as an error; 0 means the system ran out of
         ' memory or resources.
-        If iRet < 31 Then
+        If iRet <= 32 Then
             Select Case iRet
                 Case 0
                     sError = "メモリ不足です。"
@@ -1248,8 +1251,11 @@ Module mdlSystem
         Dim serializer As New Xml.Serialization.XmlSerializer(oClass.GetType())
         Dim fs As New IO.FileStream(sPath, IO.FileMode.Create)
 
-        serializer.Serialize(fs, oClass)
-        fs.Close()
+        Try
+            serializer.Serialize(fs, oClass)
+        Finally
+            fs.Close()
+        End Try
 
     End Sub
 
@@ -1261,9 +1267,11 @@ Module mdlSystem
         ' FileMode.Open throws when the file does not exist.
         Dim fs As New IO.FileStream(sPath, IO.FileMode.Open)
 
-        oClass = serializer.Deserialize(fs)
-
-        fs.Close()
+        Try
+            oClass = serializer.Deserialize(fs)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
 #End Region
