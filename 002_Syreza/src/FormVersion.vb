@@ -5,9 +5,6 @@ Imports System.Text
 
 Public Class FormVersion
 
-    ''' <summary>
-    ''' These values match the integer literals in the SoftType setter and the cases in Load.
-    ''' </summary>
     Private Enum SoftwareType
         Free = 0
         Kanpa = 1
@@ -25,10 +22,7 @@ Public Class FormVersion
     Private _Limit As String                    '使用期限
     Private _Title As String                    'タイトル
     Private _Version As String                  'バージョン
-    ''' <summary>
-    ''' Defaults to Share.
-    ''' </summary>
-    Private _SoftType As Integer = 2            'ソフトタイプ
+    Private _SoftType As Integer = SoftwareType.Share 'ソフトタイプ
 
     ''' <summary>
     ''' レジスト状態をセットします。
@@ -129,17 +123,17 @@ Public Class FormVersion
             Select Case _SoftType
                 ' Values other than 0 to 2 leave the height as it is. Load then matches no case,
                 ' so every control keeps its designer state.
-                Case 0
+                Case SoftwareType.Free
                     'フリー
                     Me.Height = 189
-                Case 1
+                Case SoftwareType.Kanpa
                     '登録済み
                     If _Regist = True Then
                         Me.Height = 320
                     Else
                         Me.Height = 360
                     End If
-                Case 2
+                Case SoftwareType.Share
                     '登録済み
                     If _Regist = True Then
                         Me.Height = 320
