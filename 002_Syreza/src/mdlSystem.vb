@@ -704,42 +704,42 @@ Module mdlSystem
 
         Else
 
-            Dim aList() As Char = Pattern.ToCharArray()
-            Dim sList As String = ""
-            Dim sListH As String = ""
+            Dim aChars() As Char = Pattern.ToCharArray()
+            Dim sNarrow As String = ""
+            Dim sWide As String = ""
             Dim oneC As Char
-            Dim oMemory As New System.Text.StringBuilder
-            For Each oneC In aList
+            Dim sbPattern As New System.Text.StringBuilder
+            For Each oneC In aChars
                 ' Each character becomes a class holding its narrow and wide forms, so "A" gives
                 ' "[AＡ]" and matches either width.
-                sList = StrConv(oneC.ToString(), VbStrConv.Narrow)
-                sListH = StrConv(oneC.ToString(), VbStrConv.Wide)
-                sList = Replace(sList, "\", "\\")
-                sList = Replace(sList, "?", "\?")
-                sList = Replace(sList, "*", "\*")
-                sList = Replace(sList, "+", "\+")
-                sList = Replace(sList, ".", "\.")
-                sList = Replace(sList, "{", "\{")
-                sList = Replace(sList, "}", "\}")
-                sList = Replace(sList, "[", "\[")
-                sList = Replace(sList, "]", "\]")
-                sList = Replace(sList, "(", "\(")
-                sList = Replace(sList, ")", "\)")
-                sList = Replace(sList, "^", "\^")
+                sNarrow = StrConv(oneC.ToString(), VbStrConv.Narrow)
+                sWide = StrConv(oneC.ToString(), VbStrConv.Wide)
+                sNarrow = Replace(sNarrow, "\", "\\")
+                sNarrow = Replace(sNarrow, "?", "\?")
+                sNarrow = Replace(sNarrow, "*", "\*")
+                sNarrow = Replace(sNarrow, "+", "\+")
+                sNarrow = Replace(sNarrow, ".", "\.")
+                sNarrow = Replace(sNarrow, "{", "\{")
+                sNarrow = Replace(sNarrow, "}", "\}")
+                sNarrow = Replace(sNarrow, "[", "\[")
+                sNarrow = Replace(sNarrow, "]", "\]")
+                sNarrow = Replace(sNarrow, "(", "\(")
+                sNarrow = Replace(sNarrow, ")", "\)")
+                sNarrow = Replace(sNarrow, "^", "\^")
                 ' "|" is kept bare so that it still works as an OR between search words.
                 If oneC.ToString() = "|" Then
-                    oMemory.Append(sList)
+                    sbPattern.Append(sNarrow)
                 Else
                     ' A character with no width variant, such as a kanji, is added as itself
                     ' without brackets.
                     If StrConv(oneC.ToString(), VbStrConv.Narrow) = StrConv(oneC.ToString(), VbStrConv.Wide) Then
-                        oMemory.Append(sList)
+                        sbPattern.Append(sNarrow)
                     Else
-                        oMemory.Append("[" & sList & sListH & "]")
+                        sbPattern.Append("[" & sNarrow & sWide & "]")
                     End If
                 End If
             Next
-            Pattern = oMemory.ToString()
+            Pattern = sbPattern.ToString()
 
         End If
 
@@ -934,7 +934,7 @@ Module mdlSystem
 
 #End Region
 
-#Region " [ ShellExec ] "
+#Region " [ Array ] "
 
     ''' <summary>
     ''' Drops empty and Nothing elements, so {"a","","b"} gives {"a","b"}. Returns Nothing when
@@ -981,7 +981,7 @@ Module mdlSystem
         Dim pos1 As Integer
         Dim pos2 As Integer
         Dim iPos As Integer = Start
-        Dim itest As Integer = 0
+        Dim iDepth As Integer = 0
         pos1 = -1
         pos2 = -1
         pos1 = String1.IndexOf(sSt, iPos)
@@ -989,7 +989,7 @@ Module mdlSystem
             Exit Function
         End If
         iSt = pos1
-        itest += 1
+        iDepth += 1
         iPos = pos1 + 1
         While True
             pos1 = String1.IndexOf(sSt, iPos)
@@ -1000,16 +1000,16 @@ Module mdlSystem
             ' With no opener left, only a closer can come next. Otherwise the nearer of the two
             ' decides whether the depth goes up or down.
             If pos1 < 0 And pos2 > 0 Then
-                itest -= 1
+                iDepth -= 1
                 iPos = pos2
             ElseIf pos1 < pos2 Then
-                itest += 1
+                iDepth += 1
                 iPos = pos1
             Else
-                itest -= 1
+                iDepth -= 1
                 iPos = pos2
             End If
-            If itest = 0 Then
+            If iDepth = 0 Then
                 iEn = iPos
                 Exit While
             End If
@@ -1073,23 +1073,23 @@ Module mdlSystem
     Public Function Get_RandomArray(ByVal Length As Integer) As Integer()
 
         Dim rand As New Random
-        Dim iDummy As New List(Of Integer)
+        Dim iPool As New List(Of Integer)
         Dim iArray() As Integer
         Dim iDeal As Integer
         Dim iSet As Integer = 0
         Dim iRand As Integer
 
         For iDeal = 0 To Length - 1
-            iDummy.Add(iDeal)
+            iPool.Add(iDeal)
         Next iDeal
         ReDim iArray(Length - 1)
 
-        While iDummy.Count > 0
+        While iPool.Count > 0
             ' Picks only from values not yet used, so no value repeats and every slot is filled.
-            iRand = rand.Next(0, iDummy.Count)
-            iArray(iSet) = iDummy(iRand)
+            iRand = rand.Next(0, iPool.Count)
+            iArray(iSet) = iPool(iRand)
 
-            iDummy.RemoveAt(iRand)
+            iPool.RemoveAt(iRand)
             iSet += 1
         End While
 
@@ -1098,7 +1098,7 @@ Module mdlSystem
 
 #End Region
 
-#Region " [ Write_Xml_Serialize ] "
+#Region " [ Write_Xml_HashTableClass ] "
 
     ''<summary>DictionaryEntryをクラスとしてXmlに記録</summary>
     Public Sub Write_Xml_HashTableClass(ByVal sPath As String, _
