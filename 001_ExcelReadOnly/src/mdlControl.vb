@@ -171,8 +171,6 @@ Module mdlControl
         Return iIndex
     End Function
     Public Function RDB_Get_RadioButton(ByVal oControls As Object) As RadioButton
-        Dim sValue As Integer = -1
-        Dim nLoop As Integer = -1
         Dim objRDB As RadioButton = Nothing
         If Get_Controls_RadioButton(oControls) Is Nothing Then Return Nothing '無RDB
         Dim objRDBTemp As RadioButton
@@ -236,7 +234,6 @@ Module mdlControl
     '※ 先checked=false再checked
     '※ 補Control的Enter事件If SystemConfig Then Exit Sub：載入參數中，離開所有動作!!!
     Public Sub Init_Application_Setting(ByVal oControls As Control)
-        Dim sAPName As String = oControls.Name
         Dim oControl As Control
         For Each oControl In Get_All_Controls(oControls)
             If TypeOf oControl Is TextBox Then                  '文字方塊
@@ -433,7 +430,6 @@ Module mdlControl
         Dim iLoop As Integer
         Dim iTemp As Integer
         Dim Nodes As TreeNodeCollection
-        Dim tNode As TreeNode
         Dim Node As TreeNode
 
         iTemp = Get_ini_Integer(oTreeView.Name, "Count", -1, sPath)

@@ -633,25 +633,21 @@ DoColor:
 
         '全角・半角を区別して検索
         If bWide = True Then
-            Dim Temp As String = ""
-            Temp = s2
             ' The backslash must be escaped first; otherwise the backslashes added by the later
             ' replacements would be doubled. Only | is not escaped and keeps its regex meaning.
-            Temp = Replace(Temp, "\", "\\")
-            Temp = Replace(Temp, "?", "\?")
-            Temp = Replace(Temp, "*", "\*")
-            Temp = Replace(Temp, "+", "\+")
-            Temp = Replace(Temp, ".", "\.")
-            Temp = Replace(Temp, "{", "\{")
-            Temp = Replace(Temp, "}", "\}")
-            Temp = Replace(Temp, "[", "\[")
-            Temp = Replace(Temp, "]", "\]")
-            Temp = Replace(Temp, "(", "\(")
-            Temp = Replace(Temp, ")", "\)")
-            Temp = Replace(Temp, "^", "\^")
-            Temp = Replace(Temp, "$", "\$")
-
-            s2 = Temp
+            s2 = Replace(s2, "\", "\\")
+            s2 = Replace(s2, "?", "\?")
+            s2 = Replace(s2, "*", "\*")
+            s2 = Replace(s2, "+", "\+")
+            s2 = Replace(s2, ".", "\.")
+            s2 = Replace(s2, "{", "\{")
+            s2 = Replace(s2, "}", "\}")
+            s2 = Replace(s2, "[", "\[")
+            s2 = Replace(s2, "]", "\]")
+            s2 = Replace(s2, "(", "\(")
+            s2 = Replace(s2, ")", "\)")
+            s2 = Replace(s2, "^", "\^")
+            s2 = Replace(s2, "$", "\$")
         Else
             Dim sw As Char
             Dim chArray As Char() = s2.ToCharArray()
@@ -692,7 +688,6 @@ DoColor:
         End If
 
         '大文字・小文字を区別して検索するかどうか
-        r = Nothing
         If bUpLow = False Then
             r = New Regex(s2, RegexOptions.IgnoreCase)
         Else
@@ -700,8 +695,6 @@ DoColor:
         End If
         m = r.Match(String1)
         IsMach_Regex = m.Success
-        r = Nothing
-        m = Nothing
     End Function
 
     Function CDate2(ByVal Expression As String) As DateTime

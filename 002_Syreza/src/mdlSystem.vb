@@ -681,26 +681,22 @@ Module mdlSystem
         IsMach_Regex = False
         If bWide Then
 
-            Dim stemp As String = ""
-            stemp = Pattern
             ' The backslash must be escaped first; escaped later, it would double the backslashes
             ' added for the other characters. "|" is not escaped, so it still separates
             ' alternatives.
-            stemp = Replace(stemp, "\", "\\")
-            stemp = Replace(stemp, "?", "\?")
-            stemp = Replace(stemp, "*", "\*")
-            stemp = Replace(stemp, "+", "\+")
-            stemp = Replace(stemp, ".", "\.")
-            stemp = Replace(stemp, "{", "\{")
-            stemp = Replace(stemp, "}", "\}")
-            stemp = Replace(stemp, "[", "\[")
-            stemp = Replace(stemp, "]", "\]")
-            stemp = Replace(stemp, "(", "\(")
-            stemp = Replace(stemp, ")", "\)")
-            stemp = Replace(stemp, "^", "\^")
-            stemp = Replace(stemp, "$", "\$")
-
-            Pattern = stemp
+            Pattern = Replace(Pattern, "\", "\\")
+            Pattern = Replace(Pattern, "?", "\?")
+            Pattern = Replace(Pattern, "*", "\*")
+            Pattern = Replace(Pattern, "+", "\+")
+            Pattern = Replace(Pattern, ".", "\.")
+            Pattern = Replace(Pattern, "{", "\{")
+            Pattern = Replace(Pattern, "}", "\}")
+            Pattern = Replace(Pattern, "[", "\[")
+            Pattern = Replace(Pattern, "]", "\]")
+            Pattern = Replace(Pattern, "(", "\(")
+            Pattern = Replace(Pattern, ")", "\)")
+            Pattern = Replace(Pattern, "^", "\^")
+            Pattern = Replace(Pattern, "$", "\$")
 
         Else
 
@@ -753,9 +749,6 @@ Module mdlSystem
         Dim m As System.Text.RegularExpressions.Match = r.Match(String1)
 
         IsMach_Regex = m.Success
-
-        r = Nothing
-        m = Nothing
     End Function
 
 #End Region
@@ -889,10 +882,7 @@ Module mdlSystem
     ''' File name of the running executable, with extension and without folder.
     ''' </summary>
     Public Function APP_ExeName() As String
-        Dim fi As System.IO.FileInfo = My.Computer.FileSystem.GetFileInfo(System.Windows.Forms.Application.ExecutablePath)
-        Dim sThis As String = fi.Name
-
-        Return sThis
+        Return My.Computer.FileSystem.GetFileInfo(System.Windows.Forms.Application.ExecutablePath).Name
     End Function
 
     ''' <summary>
